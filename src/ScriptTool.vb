@@ -134,7 +134,7 @@ Public Class ScriptTool
             .Append ("</script>")
             ' The key "message" is scoped to the page type, so a second AlertAndRedirect in the
             ' same request is ignored and only the first message and target reach the client.
-            ScriptRegister.RegisterStartupScript (parPage, "message", objScript.ToString (), True)
+            ScriptRegister.RegisterStartupScript (parPage, "message", objScript.ToString (), False)
         End With
     End Sub
     ''' <summary>
@@ -151,7 +151,7 @@ Public Class ScriptTool
             .Append ("</script>")
             ' Takes the page from HttpContext.Current.Handler, so the current handler must be a
             ' Page.
-            ScriptRegister.RegisterStartupScript ("message", objScript.ToString (), True)
+            ScriptRegister.RegisterStartupScript ("message", objScript.ToString (), False)
         End With
     End Sub
 End Class

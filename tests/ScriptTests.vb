@@ -96,6 +96,25 @@ Public Class ScriptJobTests
         Assert.Contains("window.opener = null;window.open('','_self');window.close();", Scripts(PageHost.Render(Sub(p) ScriptTool.CloseWebPageNoMsg())))
         Assert.Contains("alert('bye');window.opener = null;window.open('','_self');window.close();", Scripts(PageHost.Render(Sub(p) ScriptTool.CloseWebPageShowMsg("bye"))))
     End Sub
+
+    <Fact>
+    Public Sub AlertAndRedirect()
+        ' The first overload takes the page, the second the current request's handler; the second call is ignored.
+        For Each strHtml In {PageHost.Render(Sub(p)
+                                                 ScriptTool.AlertAndRedirect(p, "hi", "b.htm")
+                                                 ScriptTool.AlertAndRedirect(p, "again", "c.htm")
+                                             End Sub),
+                             PageHost.Render(Sub(p)
+                                                 ScriptTool.AlertAndRedirect("hi", "b.htm")
+                                                 ScriptTool.AlertAndRedirect("again", "c.htm")
+                                             End Sub)}
+            Dim strScripts = Scripts(strHtml)
+            Assert.Contains("<script language='javascript' defer>alert('hi');top.location.href='b.htm'</script>", strHtml)
+            Assert.Contains("alert('hi');top.location.href='b.htm'", strScripts)
+            Assert.DoesNotContain("<script", strScripts)
+            Assert.DoesNotContain("again", strHtml)
+        Next
+    End Sub
 End Class
 
 ''' <summary>The rules the jobs rest on.</summary>
@@ -122,10 +141,12 @@ Public Class ScriptRuleTests
                                                                     Call New ScriptMgr(p).RegisterStartupScript("frame", ScriptTool.OpenPageInFrame("a'\b.htm", "ma""in", p), False)
                                                                     ScriptTool.OpenPageInWindows("c'.htm", "n\")
                                                                     ScriptTool.CloseWebPageShowMsg("it's ""x""\")
+                                                                    ScriptTool.AlertAndRedirect(p, "say ""no""", "d'\e.htm")
                                                                 End Sub))
         Assert.Contains("parent.frames['ma\""in'].location='a\u0027\\b.htm';", strScripts)
         Assert.Contains("window.open('c\u0027.htm','n\\',", strScripts)
         Assert.Contains("alert('it\u0027s \""x\""\\');", strScripts)
+        Assert.Contains("alert('say \""no\""');top.location.href='d\u0027\\e.htm'", strScripts)
     End Sub
 
     <Fact>
