@@ -58,6 +58,7 @@ Public Class PageHost
             Dim strSite = Path.Combine(Path.GetTempPath(), "mwst-" & Guid.NewGuid().ToString("N"))
             Dim strOut = AppDomain.CurrentDomain.BaseDirectory
             Directory.CreateDirectory(Path.Combine(strSite, "bin"))
+            AddHandler AppDomain.CurrentDomain.DomainUnload, Sub() Directory.Delete(strSite, True)
             For Each strDll In Directory.GetFiles(strOut, "*.dll")
                 File.Copy(strDll, Path.Combine(strSite, "bin", Path.GetFileName(strDll)))
             Next
