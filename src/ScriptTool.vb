@@ -105,7 +105,7 @@ Public Class ScriptTool
         objScriptManage = objPage.ClientScript
         strKeyTxt = "close"
         ' alert blocks, so the window closes only after the message is dismissed.
-        strJsTxt = "alert('" & HttpUtility.JavaScriptStringEncode (Convert.ToString (parMsgTxt)) & "');" & _
+        strJsTxt = "alert('" & HttpUtility.JavaScriptStringEncode (parMsgTxt) & "');" & _
         "window.opener = null;window.open('','_self');" & _
         "window.close();"
         objType = objPage.GetType ()
