@@ -1,2 +1,0 @@
-Namespace My.Resources
-End Namespace
